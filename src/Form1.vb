@@ -121,7 +121,7 @@ Public Class Form1
                 End If
             Else
                 FolderBrowserDialog1.SelectedPath = Ostatnia
-                FolderBrowserDialog1.ShowDialog()
+                If FolderBrowserDialog1.ShowDialog() <> DialogResult.OK Then FolderBrowserDialog1.SelectedPath = ""
                 If FolderBrowserDialog1.SelectedPath.Trim <> "" Then
                     JK_Rejestry.Rejestr_Zapisz("Ostatnio użyta ścieżka", FolderBrowserDialog1.SelectedPath.Trim, False)
                     ' Only *.txt files directly in the folder are read.
@@ -210,10 +210,10 @@ Public Class Form1
                             ' holds ":61:", and the loop stops.
                             Do While (InStr(PozycjeOpis, ":61:") > 0 And InStr(PozycjeOpis, ":62F:") > 0)
 
+                                Dim Index As Integer
                                 Try
                                     Dim Element As New JK_MT940_Wyciagi_Class.JK_MT940_Pozycja_Element()
 
-                                    Dim Index As Integer
 
                                     If InStr(Mid(PozycjeOpis, 5), ":61:") > 0 Then
                                         ' A further ":61:" is searched from the fifth character,
@@ -351,16 +351,15 @@ Public Class Form1
                                     Element.Dodatkowy_opis = Dodatkowy_opis.Trim
                                     Pozycja.Dodaj_Element_Pozycji(Element)
 
-                                    ' Index - 3 is the first character of the next ":61:" tag (123
-                                    ' - 3 = 120 in the example above), so the next pass starts on
-                                    ' the next transaction. This line must run after the element
-                                    ' has been added.
-                                    If PozycjeOpis.Length > 4 Then PozycjeOpis = Mid(PozycjeOpis, Index - 3)
-
                                 Catch ex As Exception
                                     JK_Progres_Ukryj(JK_Progres)
                                     JK_Komunikat(JK_Funkcje_Graficzne._Tlo.Blad, JK_Funkcje_Graficzne._Ikona.Blad, "Błąd", ex.Message, "", JK_Funkcje_Graficzne._Button_Ikona.OK, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, True, -1, DialogResult.OK, -1, "", JK_Funkcje_Graficzne._Button_Ikona.Brak, Nothing)
                                 End Try
+                                ' Index - 3 is the first character of the next ":61:" tag (123
+                                ' - 3 = 120 in the example above), so the next pass starts on
+                                ' the next transaction. This line must run after the element
+                                ' has been added.
+                                If PozycjeOpis.Length > 4 Then PozycjeOpis = Mid(PozycjeOpis, Index - 3)
 
 
                             Loop
