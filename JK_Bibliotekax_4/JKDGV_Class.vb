@@ -22,6 +22,8 @@ Public Class JKDGV_Class
                    Typ As DataSource_Type_Enum, Opcja10 As Object, Opcja11 As Object, Opcja12 As String,
                    Opcja13 As String, Opcja14 As Boolean, Opcja15 As Integer, Opcja16 As Object, Dane As Object)
         Me.DGV = DGV
+        ' Mono draws no text in a row lower than the font's height + 5.
+        DGV.RowTemplate.Height = Math.Max(DGV.RowTemplate.Height, DGV.Font.Height + 5)
         Odswiez_DGV(True, Dane, False)
     End Sub
 

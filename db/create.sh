@@ -4,7 +4,7 @@
 set -e
 cd "$(dirname "$0")"
 pg_ctlcluster "$(ls /usr/lib/postgresql | sort -n | tail -1)" main start >/dev/null 2>&1 || true
-sql() { runuser -u postgres -- psql -v ON_ERROR_STOP=1 -q "$@"; }
+sql() { runuser -u postgres -- env PGOPTIONS='-c client_min_messages=warning' psql -v ON_ERROR_STOP=1 -q "$@"; }
 sql -c "ALTER USER postgres PASSWORD 'postgres'"
 for test in "" _test; do
     for baza in knf firma; do
