@@ -1,7 +1,6 @@
 ''' <summary>Issues 4 and 5: "Rozpocznij import" makes KB reports through the Optima stand-in.</summary>
 Public Class Import
     Private Const Rachunek = "61124000011111000012345678"
-    Private Const KNF = "Host=127.0.0.1;Username=postgres;Password=postgres;Database=jk_knf_test"
 
     Public Sub New()
         Pomocnik.Przygotuj_Firme()
@@ -11,12 +10,12 @@ Public Class Import
     Private Shared Function Importuj(P As Pomocnik, ParamArray Wyciagi() As String) As List(Of String)
         P.Wczytaj(P.Zapisz_Plik("wyciag.txt", Wyciagi))
         P.Okno.Button_Zapisz.PerformClick()
-        Return Pomocnik.Wiersze("SELECT stat_aplikacja, stat_stanowisko, stat_opis FROM dbo.jk_stat ORDER BY stat_id", KNF)
+        Return Pomocnik.Wiersze("SELECT stat_aplikacja, stat_stanowisko, stat_opis FROM dbo.jk_stat ORDER BY stat_id", Pomocnik.KNF)
     End Function
 
     <Fact>
     Public Sub Raport_z_Zapisami_i_Podmiotami()
-        Pomocnik.Sql("INSERT INTO dbo.jk_stat (stat_aplikacja, stat_stanowisko, stat_opis) VALUES ('JKOPTMT940PKO', '" & Environment.MachineName & "', 'stary')", KNF)
+        Pomocnik.Sql("INSERT INTO dbo.jk_stat (stat_aplikacja, stat_stanowisko, stat_opis) VALUES ('JKOPTMT940PKO', '" & Environment.MachineName & "', 'stary')", Pomocnik.KNF)
         Using P As New Pomocnik
             Dim Status = Importuj(P, Pomocnik.Wyciag("00123", Rachunek,
                 Pomocnik.Transakcja("0905", "C", "100,25", "PL11111111111111111111111111"),
@@ -69,7 +68,7 @@ Public Class Import
             P.Okno.ComboBox_Bazy_Wielofirmowosc.Items.RemoveAt(0)
             P.Okno.Button_Zapisz.Enabled = True
             P.Okno.Button_Zapisz.PerformClick()
-            Assert.Contains(Pomocnik.Wiersze("SELECT stat_opis FROM dbo.jk_stat", KNF), Function(w) w = "Nie znalazłem bazy: CDN_FIRMA...")
+            Assert.Contains(Pomocnik.Wiersze("SELECT stat_opis FROM dbo.jk_stat", Pomocnik.KNF), Function(w) w = "Nie znalazłem bazy: CDN_FIRMA...")
         End Using
     End Sub
 

@@ -17,7 +17,9 @@ Public Class Pomocnik
     Public ReadOnly Komunikaty As New List(Of String)
     Public ReadOnly Katalog As String = IO.Path.Combine(IO.Path.GetTempPath(), "mt940_" & Guid.NewGuid().ToString("N"))
     Private WithEvents Zegar As New Timer With {.Interval = 100}
-    Public Const Firma = "Host=127.0.0.1;Username=postgres;Password=postgres;Database=jk_firma_test"
+    ''' <summary>The tests' configuration database (App.config) and their company's database.</summary>
+    Public Shared ReadOnly KNF As String = Configuration.ConfigurationManager.ConnectionStrings("JK_KNF").ConnectionString
+    Public Shared ReadOnly Firma As String = New Npgsql.NpgsqlConnectionStringBuilder(KNF) With {.Database = "jk_firma_test"}.ConnectionString
 
     Public Sub New()
         IO.Directory.CreateDirectory(Katalog)
@@ -76,16 +78,16 @@ Public Class Pomocnik
         Okno.Button_Wczytaj.PerformClick()
     End Sub
 
-    Public Shared Sub Sql(Polecenie As String, Optional Baza As String = Firma)
-        Using Polaczenie As New Npgsql.NpgsqlConnection(Baza), Komenda As New Npgsql.NpgsqlCommand(Polecenie, Polaczenie)
+    Public Shared Sub Sql(Polecenie As String, Optional Baza As String = Nothing)
+        Using Polaczenie As New Npgsql.NpgsqlConnection(If(Baza, Firma)), Komenda As New Npgsql.NpgsqlCommand(Polecenie, Polaczenie)
             Polaczenie.Open()
             Komenda.ExecuteNonQuery()
         End Using
     End Sub
 
-    Public Shared Function Wiersze(Zapytanie As String, Optional Baza As String = Firma) As List(Of String)
+    Public Shared Function Wiersze(Zapytanie As String, Optional Baza As String = Nothing) As List(Of String)
         Dim Wynik As New DataTable
-        Using Adapter As New Npgsql.NpgsqlDataAdapter(Zapytanie, Baza)
+        Using Adapter As New Npgsql.NpgsqlDataAdapter(Zapytanie, If(Baza, Firma))
             Adapter.Fill(Wynik)
         End Using
         Return Wynik.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToList()
