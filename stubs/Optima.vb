@@ -54,8 +54,7 @@ Namespace CDNBase
 
         ''' <summary>Stores the reports added in this session, and their entries.</summary>
         Public Sub Save()
-            Using Baza As New Npgsql.NpgsqlConnection(Polaczenie)
-                Baza.Open()
+            Using Baza = Otworz()
                 For Each Raport In Raporty
                     Raport.Zapisz(Baza)
                 Next
