@@ -157,7 +157,9 @@ Public Class Form1
                     ' instead of the same one.
                     Do While InStr(Plik_A, ":20:") > 0
                         Plik_A = Mid(Plik_A, InStr(Plik_A, ":20:"))
-                        Dim Lin As String = Plik_A
+                        ' The statement ends where the next ":20:" starts, so no tag of the next
+                        ' statement is read into this one.
+                        Dim Lin As String = Mid(Plik_A, 1, IIf(InStr(5, Plik_A, ":20:") > 0, InStr(5, Plik_A, ":20:") - 1, Len(Plik_A)))
                         Dim Dodany As Boolean = False
 
                         Dim Wyciag As New JK_MT940_Wyciagi_Class.JK_MT940_Wyciag()
@@ -243,8 +245,11 @@ Public Class Form1
 
                                     txt_pom = Mid(txt_pom, 11)
                                     ' Characters 11 to 14 are the MMDD entry date, combined with
-                                    ' the year of the value date.
+                                    ' the year of the value date, or the year next to it when
+                                    ' that puts the two dates more than half a year apart.
                                     Element.Data_Ksiegowania = CDate(Year(Element.Data_Waluty) & "-" & Mid(txt_pom, 1, 2) & "-" & Mid(txt_pom, 3, 2))
+                                    If DateDiff(DateInterval.Day, Element.Data_Waluty, Element.Data_Ksiegowania) > 183 Then Element.Data_Ksiegowania = Element.Data_Ksiegowania.AddYears(-1)
+                                    If DateDiff(DateInterval.Day, Element.Data_Waluty, Element.Data_Ksiegowania) < -183 Then Element.Data_Ksiegowania = Element.Data_Ksiegowania.AddYears(1)
                                     txt_pom = Mid(txt_pom, 5)
 
                                     ' Six further characters are skipped before the debit/credit

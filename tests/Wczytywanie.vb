@@ -52,18 +52,23 @@ Public Class Wczytywanie
     Public Sub Reguly_Wyciagow()
         Using P As New Pomocnik
             ' Currency letters and references without "//" in the first statement, a second
-            ' statement in the same file without ":61:".
-            P.Wczytaj(P.Zapisz_Plik("dwa.txt",
+            ' statement in the same file without ":61:", a third whose entry dates lie across
+            ' a year end from their value dates.
+            P.Wczytaj(P.Zapisz_Plik("trzy.txt",
                 Pomocnik.Wyciag("7", "61124000011111000012345678",
                     Pomocnik.Transakcja("0902", "D", "10,50", "PL33333333333333333333333333", "EUR", "REFKLIENTA"),
                     Pomocnik.Transakcja("0903", "C", "20,00", "PL44444444444444444444444444")),
-                Pomocnik.Wyciag("8", "99124000011111000012345678")))
+                Pomocnik.Wyciag("8", "99124000011111000012345678"),
+                Pomocnik.Wyciag("9", "99124000011111000012345678",
+                    Pomocnik.Transakcja("1231", "C", "1,00", "").Replace("12311231", "12310102"),
+                    Pomocnik.Transakcja("0101", "C", "2,00", "").Replace("01010101", "01011231"))))
 
             Dim W = Wyciagi(P)
-            Assert.Equal({"7", "8"}, W.Select(Function(x) x.Numer_Wyciągu))
-            Assert.Equal({2, 0}, W.Select(Function(x) x.Pozycje.Sum(Function(o) o.Elementy.Length)))
+            Assert.Equal({"7", "8", "9"}, W.Select(Function(x) x.Numer_Wyciągu))
+            Assert.Equal({2, 0, 2}, W.Select(Function(x) x.Pozycje.Sum(Function(o) o.Elementy.Length)))
             Assert.Equal(":60F:C190901PLN1000,00", W(1).Saldo_Otwarcia)
             Dim E = Elementy(P)
+            Assert.Equal({"2020-01-02", "2018-12-31"}, E.Skip(2).Select(Function(x) x.Data_Ksiegowania.ToString("yyyy-MM-dd")))
             Assert.Equal({"EUR10,50N641R", "10,5", "REFKLIENTA", "REFKLIENTA", "PL33333333333333333333333333"},
                          {E(0).Litera_Kodu_Waluty, E(0).Kwota.ToString, E(0).Referencje_klienta, E(0).Referencje_banku, E(0).Rachunek_Klienta})
             Assert.Null(E(1).Litera_Kodu_Waluty)
