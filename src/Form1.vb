@@ -451,19 +451,19 @@ Public Class Form1
         ' One pass per distinct company name on the loaded statements. Each company gets its own
         ' login, reports and logout.
         For Each Nazwa_Bazy_CDN As String In Dokumenty_MT940_Wyciagi.Lista_Baz_CDN
-            Dim Konto_Z_Przelewu_Znalezione As Boolean = False
+            Dim Baza_Znaleziona As Boolean = False
 
             For Each pozycja As System.Collections.DictionaryEntry In ComboBox_Bazy_Wielofirmowosc.Items
                 If pozycja.Key.ToUpper.Trim = Nazwa_Bazy_CDN.ToString.ToUpper Then
 
                     ComboBox_Bazy_Wielofirmowosc.Text = pozycja.Key
-                    Konto_Z_Przelewu_Znalezione = True
+                    Baza_Znaleziona = True
                     Exit For
                 Else
                     oo()
                 End If
             Next
-            If Konto_Z_Przelewu_Znalezione = True Then
+            If Baza_Znaleziona = True Then
                 If JK_CDN_Logowanie_OPT("KB", ComboBox_Bazy_Wielofirmowosc, New CDNBase.ApplicationClass(), JK_OPT_Login, False, Nothing, False) = True Then
                     Form_Status_Dodaj_Opis("#Z      Aktywna baza: " & ComboBox_Bazy_Wielofirmowosc.SelectedItem.value, False, "", False, False)
                     Dodaj_Raporty(Nazwa_Bazy_CDN)
@@ -607,10 +607,10 @@ Public Class Form1
                                 .DataDok = pElement.Data_Ksiegowania
                                 'BLOK.Poczatek
                                 'Wyszukuje kontrahenta po nr rachunku jeżeli nazwa jest pomocnicza (Taki ktory ma podobnie przypisane rachunki)
-                                Dim MioaprKnt_NrRachunku As String = If(pElement.Rachunek_Klienta, "").Trim
-                                Dim RecSet_SPL = Tabela_Select("SPL_PodmiotID, SPL_PodmiotTyp, SPL_RachunekNr0", "CDN.SchematPlatnosci", "  ( SPL_RachunekNr0  = N'" & MioaprKnt_NrRachunku.Replace("'", "''") & "')", "", False, 0)
+                                Dim Kontrahent_NrRachunku As String = If(pElement.Rachunek_Klienta, "").Trim
+                                Dim RecSet_SPL = Tabela_Select("SPL_PodmiotID, SPL_PodmiotTyp, SPL_RachunekNr0", "CDN.SchematPlatnosci", "  ( SPL_RachunekNr0  = N'" & Kontrahent_NrRachunku.Replace("'", "''") & "')", "", False, 0)
 
-                                If MioaprKnt_NrRachunku.Trim <> "" Then
+                                If Kontrahent_NrRachunku.Trim <> "" Then
                                     'Jeżeli numer rachunku jest wypełniony to szukam
 
                                     Try
@@ -638,7 +638,7 @@ Public Class Form1
 
                                             Form_Status_Dodaj_Opis_Debug("#R     znaleziony pracownik: [" & .Podmiot.Akronim & "] " & .Podmiot.Nazwa1, False, "", False)
                                         Catch ex3 As Exception
-                                            Form_Status_Dodaj_Opis("#P" & "Brak podmiotu z rachunkiem: " & IIf(MioaprKnt_NrRachunku.Trim = "", "puste pole nr rachunku - ", MioaprKnt_NrRachunku) & " zostanie użyty kontrahent !NIEOKREŚLONY!", False, "", False, False)
+                                            Form_Status_Dodaj_Opis("#P" & "Brak podmiotu z rachunkiem: " & IIf(Kontrahent_NrRachunku.Trim = "", "puste pole nr rachunku - ", Kontrahent_NrRachunku) & " zostanie użyty kontrahent !NIEOKREŚLONY!", False, "", False, False)
                                             ' Last resort is the contractor with id 1, which the
                                             ' message names !NIEOKREŚLONY!. The description
                                             ' prefers Opis_Tranzakcji when it is filled.
@@ -652,7 +652,7 @@ Public Class Form1
                                     End Try
                                     oo()
                                 Else
-                                    Form_Status_Dodaj_Opis("#P" & "Brak podmiotu z rachunkiem: " & IIf(MioaprKnt_NrRachunku.Trim = "", "puste pole nr rachunku - ", MioaprKnt_NrRachunku) & " zostanie użyty kontrahent !NIEOKREŚLONY!", False, "", False, False)
+                                    Form_Status_Dodaj_Opis("#P" & "Brak podmiotu z rachunkiem: " & IIf(Kontrahent_NrRachunku.Trim = "", "puste pole nr rachunku - ", Kontrahent_NrRachunku) & " zostanie użyty kontrahent !NIEOKREŚLONY!", False, "", False, False)
                                     ' Same fallback when the statement line carries no
                                     ' counterparty account.
                                     .Podmiot = JK_OPT_Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_kntID = 1 ")
