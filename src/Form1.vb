@@ -130,7 +130,6 @@ Public Class Form1
             End If
 
             Me.Refresh()
-            Dim Czy_DOPISYWAC_Wyciag_do_Listy_Dok_MT940_Wyciagi As Boolean = False
 
             ' Both collections are replaced on every load, but the grids were built with the
             ' earlier instances. So Button_Wczytaj_Click must pass the new ones to Odswiez_DGV.
@@ -160,7 +159,6 @@ Public Class Form1
                         ' The statement ends where the next ":20:" starts, so no tag of the next
                         ' statement is read into this one.
                         Dim Lin As String = Mid(Plik_A, 1, IIf(InStr(5, Plik_A, ":20:") > 0, InStr(5, Plik_A, ":20:") - 1, Len(Plik_A)))
-                        Dim Dodany As Boolean = False
 
                         Dim Wyciag As New JK_MT940_Wyciagi_Class.JK_MT940_Wyciag()
                         ' Starts one character after ":25:". If the tag is absent, InStr returns 0
@@ -198,7 +196,6 @@ Public Class Form1
                             oo()
                         End If
                         If InStr(Lin, ":61:") > 0 Then
-                            Dodany = True
                             Lin = Mid(Lin, InStr(Lin, ":61:"))
                             Dim PozycjeOpis As String = Lin
                             ' A line starting with "-" ends the statement block, so transactions
@@ -454,7 +451,7 @@ Public Class Form1
             Dim Baza_Znaleziona As Boolean = False
 
             For Each pozycja As System.Collections.DictionaryEntry In ComboBox_Bazy_Wielofirmowosc.Items
-                If pozycja.Key.ToUpper.Trim = Nazwa_Bazy_CDN.ToString.ToUpper Then
+                If pozycja.Key.ToUpper.Trim = Nazwa_Bazy_CDN.ToUpper Then
 
                     ComboBox_Bazy_Wielofirmowosc.Text = pozycja.Key
                     Baza_Znaleziona = True
@@ -474,7 +471,7 @@ Public Class Form1
                 Wylogowanie(Nothing, False)
                 Application.DoEvents()
             Else
-                Form_Status_Dodaj_Opis("#CNie znalazłem bazy: " & ("CDN_" & Nazwa_Bazy_CDN).ToString.ToUpper.Trim & "...", False, "", False, False)
+                Form_Status_Dodaj_Opis("#CNie znalazłem bazy: " & ("CDN_" & Nazwa_Bazy_CDN).ToUpper.Trim & "...", False, "", False, False)
             End If
         Next
         Me.Enabled = True
@@ -505,9 +502,9 @@ Public Class Form1
                         ' spaces removed, against the statement account.
                         Dim Rachunek As Object = JK_OPT_Sesja.CreateObject("CDN.Rachunki").Item("replace(replace(BRa_RachunekNr,'-',''),' ','') = '" & Wyciag.Numer_Rachunku.Trim.Replace("'", "''") & "'")
 
-                        Dim RaportKB As OP_KASBOLib.RaportKBClass = CType(JK_OPT_Sesja.CreateObject("CDN.RaportyKB").AddNew(), OP_KASBOLib.RaportKBClass)
+                        Dim RaportKB As OP_KASBOLib.RaportKBClass = JK_OPT_Sesja.CreateObject("CDN.RaportyKB").AddNew()
                         With RaportKB
-                            .Rachunek = CType(Rachunek, OP_KASBOLib.Rachunek)
+                            .Rachunek = Rachunek
                             ' These are sentinel dates: the report opens on the earliest entry
                             ' date and closes on the latest. With no entries, DataOtw stays
                             ' 2999-01-01 and DataZam stays 2001-01-01.
@@ -629,7 +626,7 @@ Public Class Form1
                                             ' the employee id. The history record ending
                                             ' 2999-12-31 becomes the subject.
                                             Dim RecSet_PRE = Tabela_Select("PRE_PraId", "CDN.PracEtaty", "( 3 = " & RecSet_SPL.Rows(0)("SPL_PodmiotTyp") & " and  PRE_PreId = " & RecSet_SPL.Rows(0)("SPL_PodmiotID") & ")", "", False, 0)
-                                            Dim Pracownik As CDNPrac.Pracownik = CType(JK_OPT_Sesja.CreateObject("CDN.Pracownicy").Item("Pra_PraId = " & RecSet_PRE.Rows(0)("PRE_PraId")), CDNPrac.Pracownik)
+                                            Dim Pracownik As CDNPrac.Pracownik = JK_OPT_Sesja.CreateObject("CDN.Pracownicy").Item("Pra_PraId = " & RecSet_PRE.Rows(0)("PRE_PraId"))
                                             Dim Pracownik_record As Object = Pracownik.Historia.Item("Pre_dataDo = '2999-12-31'")
 
                                             .PodTypZrodla = 3
