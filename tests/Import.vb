@@ -1,4 +1,4 @@
-''' <summary>Issues 4 and 5: "Rozpocznij import" makes KB reports through the Optima stand-in.</summary>
+''' <summary>"Rozpocznij import" makes KB reports through the Optima stand-in.</summary>
 Public Class Import
     Private Const Rachunek = "61124000011111000012345678"
 

@@ -1,4 +1,4 @@
-''' <summary>Issue 3: "Otwórz plik" reads PROFFICE MT940 files into the two grids.</summary>
+''' <summary>"Otwórz plik" reads PROFFICE MT940 files into the two grids.</summary>
 Public Class Wczytywanie
 
     Private Shared Function Elementy(P As Pomocnik) As List(Of JK_MT940_Pozycja_Element)
